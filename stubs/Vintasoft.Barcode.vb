@@ -102,12 +102,12 @@ Namespace Vintasoft.Barcode
             ' Each quarter turn counterclockwise brings the next direction onto the rows; the
             ' image turned 45° gives the lines at 45° and 135°, both ways.
             For k As Integer = 0 To 3
-                If (Settings.ScanDirection And vueltas(k)) <> 0 Then LeerLineas(recta, lector, valores, lecturas, lineas)
-                If diagonal IsNot Nothing Then
-                    LeerLineas(diagonal, lector, valores, lecturas, lineas)
-                    diagonal = diagonal.rotateCounterClockwise()
+                If k > 0 Then
+                    recta = recta.rotateCounterClockwise()
+                    If diagonal IsNot Nothing Then diagonal = diagonal.rotateCounterClockwise()
                 End If
-                recta = recta.rotateCounterClockwise()
+                If (Settings.ScanDirection And vueltas(k)) <> 0 Then LeerLineas(recta, lector, valores, lecturas, lineas)
+                If diagonal IsNot Nothing Then LeerLineas(diagonal, lector, valores, lecturas, lineas)
             Next
 
             Return (From v In valores
