@@ -283,7 +283,9 @@ Public Class ReconocerForm
             barcodeReader.Settings.MinConfidence = 1
             barcodeReader.Settings.ThresholdIterations = 1
             barcodeReader.Settings.ThresholdMode = CType(0, Vintasoft.Barcode.ThresholdMode)
-            infos = barcodeReader.ReadBarcodes(System.Drawing.Image.FromFile(ruta))
+            Using imagen As System.Drawing.Image = System.Drawing.Image.FromFile(ruta)
+                infos = barcodeReader.ReadBarcodes(imagen)
+            End Using
             Dim i, n As Integer
             n = 0
             ' One row is added per barcode found, so an image with several barcodes appears
