@@ -60,7 +60,6 @@ Public Class ReconocerForm
 #Region " Métodos Privados "
 
     Private Sub ReconocerForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim ex As System.Exception
         Try
             ' Columns are built only for an empty table. A table passed in with rows must already
             ' have these five columns.
@@ -87,7 +86,7 @@ Public Class ReconocerForm
                 Me.RecorrerImagenes()
             End If
 
-        Catch ex
+        Catch ex As System.Exception
             Recursos.Comun.ControlErrores.Log(ex, Me)
         End Try
     End Sub 'ReconocerForm_Load
