@@ -138,7 +138,6 @@ Public Class ReconocerForm
     Private Sub LeerCodigosBarraImagen(ByVal idImagen As Integer)
         Dim infos As Vintasoft.Barcode.IBarcodeInfo()
         Dim barcodeReader As New Vintasoft.Barcode.BarcodeReader()
-        Dim getInfo As Boolean = False
         Try
             barcodeReader.Settings.ScanBarcodeTypes = Vintasoft.Barcode.BarcodeType.Code39
             ' Unlike the folder path, scanner pages are also searched at 45 and 135 degrees.
@@ -213,11 +212,10 @@ Public Class ReconocerForm
 
     Private Sub ListarImagenesRecursivo(ByVal directorio As String, ByVal recursivo As Boolean)
         Dim sSubDirs() As String
-        Dim i As Integer, iPos As Integer
-        Dim sDirActual As String
+        Dim i As Integer
         Dim sArchivos() As String
         Dim fi As System.IO.FileInfo
-        Dim j, ii As Integer
+        Dim j As Integer
 
         Try
 
@@ -233,8 +231,6 @@ Public Class ReconocerForm
                 ' Subfolders are read before this folder's own files, so rows from deeper folders
                 ' come first in the grid.
                 For i = 0 To sSubDirs.GetUpperBound(0)
-                    iPos = sSubDirs(i).LastIndexOf("\")
-                    sDirActual = sSubDirs(i).Substring(iPos + 1, sSubDirs(i).Length - (iPos + 1))
                     'listar el siguiente subdirectorio de forma recursiva.
                     Me.ListarImagenesRecursivo(sSubDirs(i), recursivo)
                 Next i
@@ -242,10 +238,7 @@ Public Class ReconocerForm
 
             'Si este directorio contiene archivos imagen...
             sArchivos = System.IO.Directory.GetFiles(directorio)
-            j = 0
-            ii = 0
-            ii = sArchivos.Length() - 1
-            For j = 0 To ii
+            For j = 0 To sArchivos.Length - 1
                 fi = My.Computer.FileSystem.GetFileInfo(sArchivos(j))
                 ' The empty-extension test is needed because InStr with an empty search string
                 ' returns 1, which would accept files without an extension.
@@ -264,7 +257,6 @@ Public Class ReconocerForm
     Private Sub LeerCodigosBarra(ByVal ruta As String, ByVal nombre As String)
         Dim infos As Vintasoft.Barcode.IBarcodeInfo()
         Dim barcodeReader As New Vintasoft.Barcode.BarcodeReader()
-        Dim getInfo As Boolean = False
         Try
             barcodeReader.Settings.ScanBarcodeTypes = Vintasoft.Barcode.BarcodeType.Code39
             barcodeReader.Settings.ScanDirection = Vintasoft.Barcode.ScanDirection.LeftToRight Or Vintasoft.Barcode.ScanDirection.RightToLeft Or Vintasoft.Barcode.ScanDirection.TopToBottom Or Vintasoft.Barcode.ScanDirection.BottomToTop
@@ -285,8 +277,7 @@ Public Class ReconocerForm
             Using imagen As System.Drawing.Image = System.Drawing.Image.FromFile(ruta)
                 infos = barcodeReader.ReadBarcodes(imagen)
             End Using
-            Dim i, n As Integer
-            n = 0
+            Dim i As Integer
             ' One row is added per barcode found, so an image with several barcodes appears
             ' several times.
             For i = 0 To infos.Length - 1
