@@ -293,12 +293,12 @@ Public Class ReconocerForm
         End Try
 
     End Sub
-    Private Sub GetShortInfo(ByVal n As Integer, ByVal info As Vintasoft.Barcode.IBarcodeInfo, ByVal idImagen As String)
+    Private Sub GetShortInfo(ByVal n As Integer, ByVal info As Vintasoft.Barcode.IBarcodeInfo, ByVal nombre As String)
         Dim drNueva As DataRow = Me.myDataTableCodigos.NewRow
         Try
             ' Only Imagen, CodigoBarras and Fiabilidad are filled. Numero and RutaCompleta are
             ' left unset.
-            drNueva(Me.uxColumnImagen.Index) = idImagen
+            drNueva(Me.uxColumnImagen.Index) = nombre
             drNueva(Me.uxColumnValor.Index) = info.Value
             drNueva(Me.uxColumnFiabilidad.Index) = Math.Round(info.Confidence) & "%"
             Me.myDataTableCodigos.Rows.Add(drNueva)
@@ -306,10 +306,10 @@ Public Class ReconocerForm
             Recursos.Comun.ControlErrores.Log(ex, Me)
         End Try
     End Sub
-    Private Sub FilaVacia(ByVal idImagen As String)
+    Private Sub FilaVacia(ByVal nombre As String)
         Dim drNueva As DataRow = Me.myDataTableCodigos.NewRow
         Try
-            drNueva(Me.uxColumnImagen.Index) = idImagen
+            drNueva(Me.uxColumnImagen.Index) = nombre
             Me.myDataTableCodigos.Rows.Add(drNueva)
         Catch ex As System.Exception
             Recursos.Comun.ControlErrores.Log(ex, Me)
